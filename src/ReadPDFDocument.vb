@@ -11,14 +11,14 @@ Public Class ReadPDFDocument
         Dim _argList As New ArrayList
 
         '開くソフトのパスを取得する
-        Dim aryPath As String = "https://www.release.tdnet.info/inbs/" + pdf
+        Dim aryPath As String = Configuration.ConfigurationManager.AppSettings("DisclosureServer") + pdf
         Dim OpenPDF As New ReadPDFDocument
         Dim exePath As String = OpenPDF.GetExtApPath(aryPath)
 
         'ファイルを開く
         Try
-            '実行するファイル名
-            _psInfo.FileName = exePath
+            '実行するファイル名 (without its quotes, which Mono cannot start)
+            _psInfo.FileName = exePath.Trim(""""c)
 
             '実行するファイルのパラメータ
             _psInfo.Arguments = """" & aryPath.Replace("""", "%22") & """"

@@ -43,6 +43,9 @@ Public Class ReadPDFDocument
         Catch oExcept As System.InvalidOperationException
             MessageBox.Show(oExcept.Message, _
                 "エラー", MessageBoxButtons.OK)
+        Catch oExcept As System.ComponentModel.Win32Exception
+            MessageBox.Show(oExcept.Message, _
+                "エラー", MessageBoxButtons.OK)
         End Try
     End Sub
     ''' <summary>
@@ -124,9 +127,10 @@ Public Class ReadPDFDocument
             Catch
             End Try
         End Try
-        ' Cuts the command after the first "exe" and adds a closing quote: "C:\V\view.exe" "%1"
-        ' becomes "C:\V\view.exe".
-        exePath = Microsoft.VisualBasic.Left(exePath, exePath.IndexOf("exe") + 3) + """"
+        ' Cuts the command after the first ".exe" in any case, closing the quote it opens with:
+        ' "C:\V\view.exe" "%1" becomes "C:\V\view.exe", C:\V\VIEW.EXE %1 becomes C:\V\VIEW.EXE.
+        exePath = Microsoft.VisualBasic.Left(exePath, _
+            exePath.IndexOf(".exe", StringComparison.OrdinalIgnoreCase) + 4) + If(exePath.StartsWith(""""), """", "")
 
         Return exePath
     End Function

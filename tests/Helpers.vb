@@ -71,12 +71,13 @@ Friend Module Machine
     Public ReadOnly ViewerLog As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PdfViewer.log")
 
     ''' <summary>
-    ''' Associates .pdf with the stand-in viewer in the registry, as the README does by hand.
+    ''' Associates .pdf with the stand-in viewer in the registry, as the README does by hand, or
+    ''' with another open command.
     ''' </summary>
-    Public Sub AssociateViewer()
+    Public Sub AssociateViewer(Optional ByVal Command As String = Nothing)
         Registry.ClassesRoot.CreateSubKey(".pdf").SetValue("", "PdfViewer.Document")
-        Registry.ClassesRoot.CreateSubKey("PdfViewer.Document\shell\open\command").SetValue("", _
-            """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PdfViewer.exe") & """ ""%1""")
+        Registry.ClassesRoot.CreateSubKey("PdfViewer.Document\shell\open\command").SetValue("", If(Command, _
+            """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PdfViewer.exe") & """ ""%1"""))
     End Sub
 
     ''' <summary>

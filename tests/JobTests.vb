@@ -167,4 +167,19 @@ Public Class JobTests
         Assert.Equal({DisclosureServer.Address & "x.pdf" & vbTab & "8"}, ViewerLines())
     End Sub
 
+    <Fact>
+    Public Sub OpenPDFStartsAnUnquotedUpperCaseViewerAndReportsOneThatCannotStart()
+        Dim Viewer As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PDFVIEWER.EXE")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PdfViewer.exe"), Viewer, True)
+        Using Server As New DisclosureServer, Boxes As New MessageBoxCloser
+            Server.Files("x.pdf") = "%PDF-1.4"
+            AssociateViewer(Viewer & " %1")
+            ReadPDFDocument.OpenPDF("x.pdf")
+            AssociateViewer("""/nonexistent/viewer.exe"" ""%1""")
+            ReadPDFDocument.OpenPDF("x.pdf")
+            Assert.Single(Boxes.Texts)
+        End Using
+        Assert.Equal({DisclosureServer.Address & "x.pdf" & vbTab & "8"}, ViewerLines())
+    End Sub
+
 End Class

@@ -34,7 +34,7 @@ Module Module1
         Next V
 
         'すべて失敗したなら、例外処理（エラー処理）へ
-        If Err.Number = 0 Then Return Obj
+        If Not Obj Is Nothing Then Return Obj
 
         On Error GoTo 0
 

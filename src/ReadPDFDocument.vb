@@ -47,6 +47,7 @@ Public Class ReadPDFDocument
             MessageBox.Show(oExcept.Message, _
                 "エラー", MessageBoxButtons.OK)
         End Try
+        _process.Dispose()
     End Sub
     ''' <summary>
     ''' Lookup order: the per-user Application value, then the entry named by MRUList, then

@@ -20,7 +20,6 @@ Public Class Form2
         Dim code As Integer     'コード
         Dim Timing As Integer = 0   '時間
         Dim cash_code As Integer    'キャッシュしているコードを格納
-        Dim XmlCode As Integer  'XMLドキュメントから取得する
         Dim list_cnt As Integer = Form1.ListBox1.Items.Count     'リストボックスの挿入数
 
         Select Case TextBox1.Text
@@ -87,7 +86,7 @@ Public Class Form2
             End If
         End If
 
-        timerInterval = Convert.ToInt32(FormsTimer.timer.Interval)
+        timerInterval = FormsTimer.timer.Interval
 
         'NumericUpDownの設定
         NumericUpDown1.Minimum = 1
@@ -113,13 +112,12 @@ Public Class Form2
 
     Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDown1.ValueChanged
 
-        Dim FT As New FormsTimer
         Dim timerInterval As Integer
         Dim time As Integer
         Dim code As Integer = 0
 
 
-        timerInterval = Convert.ToInt32(FormsTimer.timer.Interval)
+        timerInterval = FormsTimer.timer.Interval
         time = Decimal.ToInt32(NumericUpDown1.Value)
         ' Assigning Value in Load also raises this event; the comparison keeps an unchanged
         ' interval from being written again, while a saved time that differs is applied here.

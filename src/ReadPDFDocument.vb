@@ -8,7 +8,6 @@ Public Class ReadPDFDocument
     Public Shared Sub OpenPDF(ByVal pdf As String)
         Dim _psInfo As New ProcessStartInfo
         Dim _process As New Process
-        Dim _argList As New ArrayList
 
         '開くソフトのパスを取得する
         Dim aryPath As String = Configuration.ConfigurationManager.AppSettings("DisclosureServer") + pdf

@@ -20,7 +20,6 @@ Public Class SetXmlDocument
         Dim CodeElement As XmlElement
         Dim NewCodeText As XmlText
         Dim NewCodeElement As XmlElement
-        Dim NewTimeText As XmlText
         Dim NewTimeElement As XmlElement
         Dim Xmlcodelist As XmlNodeList
         Dim Xmlnode As XmlNode

@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 
 Public Class Form2
 
-    Private XmlDoc As New SetXmlDocument
+    Private XmlPage As New SetXmlDocument
 
     Public Sub New()
 
@@ -54,7 +54,7 @@ Public Class Form2
 
                         ' Timing 0 makes CreatXMLDocument take its code branch; the file is
                         ' written before the list box is updated.
-                        XmlDoc.CreatXMLDocument(code, Timing)
+                        XmlPage.CreatXMLDocument(code, Timing)
                         Form1.ListBox1.Items.Add(code)
                     Else
                         MessageBox.Show("正しいコードを入力してください")
@@ -125,7 +125,7 @@ Public Class Form2
             ' Minutes to milliseconds: 5 becomes 300000.
             FormsTimer.timer.Interval = time * 60000
             ' Code 0 makes CreatXMLDocument store the time instead of a code.
-            XmlDoc.CreatXMLDocument(code, time)
+            XmlPage.CreatXMLDocument(code, time)
         End If
 
     End Sub

@@ -10,9 +10,9 @@ Public Class ReadPDFDocument
         Dim _process As New Process
 
         '開くソフトのパスを取得する
-        Dim aryPath As String = Configuration.ConfigurationManager.AppSettings("DisclosureServer") + pdf
-        Dim OpenPDF As New ReadPDFDocument
-        Dim exePath As String = OpenPDF.GetExtApPath(aryPath)
+        Dim pdfPath As String = Configuration.ConfigurationManager.AppSettings("DisclosureServer") + pdf
+        Dim Document As New ReadPDFDocument
+        Dim exePath As String = Document.GetExtApPath(pdfPath)
 
         'ファイルを開く
         Try
@@ -20,7 +20,7 @@ Public Class ReadPDFDocument
             _psInfo.FileName = exePath.Trim(""""c)
 
             '実行するファイルのパラメータ
-            _psInfo.Arguments = """" & aryPath.Replace("""", "%22") & """"
+            _psInfo.Arguments = """" & pdfPath.Replace("""", "%22") & """"
 
             '新しいウィンドウを開かない
             _psInfo.CreateNoWindow = False

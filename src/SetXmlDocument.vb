@@ -136,7 +136,7 @@ Public Class SetXmlDocument
 
         Dim XmlDoc As New XmlDocument
         Dim node As XmlNode
-        Dim [Date]() As String
+        Dim Data() As String
         Dim XmlFileFolder As String
         Dim CodeElement As XmlElement
         Dim Xmlcodelist As XmlNodeList
@@ -153,11 +153,11 @@ Public Class SetXmlDocument
             Xmlcodelist = CodeElement.GetElementsByTagName("code")
 
             ' Count + 1 slots, with index 0 reserved for the time.
-            ReDim [Date](Xmlcodelist.Count)
+            ReDim Data(Xmlcodelist.Count)
             ' With more than ten codes the code slots stay Nothing.
             If Xmlcodelist.Count < 11 And Xmlcodelist.Count > 0 Then   '要素数が10以下のとき
                 For Each node In Xmlcodelist
-                    [Date](cnt) = node.InnerText
+                    Data(cnt) = node.InnerText
                     cnt += 1
                 Next
             End If
@@ -165,9 +165,9 @@ Public Class SetXmlDocument
             Xmlcodelist = CodeElement.GetElementsByTagName("time")
             If Xmlcodelist.Count > 0 Then
                 node = Xmlcodelist.Item(0)
-                [Date](0) = node.InnerText
+                Data(0) = node.InnerText
             End If
-            LoadXMLDocument = [Date]
+            LoadXMLDocument = Data
 
         Catch ex As XmlException
         Catch ex As Exception

@@ -4,7 +4,7 @@ Imports System.Threading
 ' The tests share the program's shared timer and its stock.xml, so none runs beside another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-Public Class JobTests
+Public Class ProgramTests
 
     Private ReadOnly XmlPage As New SetXmlDocument
 

@@ -211,7 +211,6 @@ Public Class SetXmlDocument
         Dim XmlDoc As New XmlDocument
         Dim XmlFileFolder As String
         Dim CodeElement As XmlElement
-        Dim Xmlcodelist As XmlNodeList
         Dim i As Integer
 
 
